@@ -164,6 +164,19 @@ Public Class Form1
     End Sub
 
 
+    ' Find the first video capture device (ie Web Camera) of the system device enumeration and
+    ' bind its moniker to the device's capture filter.
+    Public Function FindCaptureDevice() As IBaseFilter
+        Dim source As Object = Nothing
+        Dim iid As Guid = GetType(IBaseFilter).GUID
+        Dim devices As DsDevice() = DsDevice.GetDevicesOfCat(FilterCategory.VideoInputDevice)
+        If devices.Length = 0 Then
+            Throw New ApplicationException("No video capture device was found.")
+        End If
+        devices(0).Mon.BindToObject(Nothing, Nothing, iid, source)
+        Return DirectCast(source, IBaseFilter)
+    End Function
+
     ' Make graph and obtain its interfaces.
     Public Sub GetInterfaces()
         Dim hr As Integer = 0
@@ -212,7 +225,7 @@ Public Class Form1
     '   then call our HandleGraphEvent() method
 
 
-    Protected Sub WndProc(ByRef m As Message)
+    Protected Overrides Sub WndProc(ByRef m As Message)
         Select Case m.Msg
             Case Me.WM_GRAPHNOTIFY
                 HandleGraphEvent()
