@@ -190,9 +190,9 @@ Public Class Form1
         VideoWindow = DirectCast(GraphBuilder, IVideoWindow)
         MediaEventEx = DirectCast(GraphBuilder, IMediaEventEx)
 
-        ' Graph events are posted to PictureBox1's window handle with WM_GRAPHNOTIFY. This needs
-        ' MediaEventEx, so it must follow the casts above.
-        hr = MediaEventEx.SetNotifyWindow(Me.PictureBox1.Handle, WM_GRAPHNOTIFY, IntPtr.Zero)
+        ' Graph events are posted to the form's window handle with WM_GRAPHNOTIFY, for WndProc. This
+        ' needs MediaEventEx, so it must follow the casts above.
+        hr = MediaEventEx.SetNotifyWindow(Me.Handle, WM_GRAPHNOTIFY, IntPtr.Zero)
         DsError.ThrowExceptionForHR(hr)
         Debug.WriteLine("I started Sub Get interfaces , the result is : " + DsError.GetErrorText(hr))
     End Sub
@@ -232,7 +232,7 @@ Public Class Form1
         End Select
         ' Pass this message to the video window for notification of system changes
         If VideoWindow Is Nothing = False Then
-            VideoWindow.NotifyOwnerMessage(m.HWnd, m.Msg, CType(m.WParam.ToInt32(), IntPtr), CType(m.LParam.ToInt32(), IntPtr))
+            VideoWindow.NotifyOwnerMessage(m.HWnd, m.Msg, m.WParam, m.LParam)
         End If
         MyBase.WndProc(m)
     End Sub
@@ -241,8 +241,8 @@ Public Class Form1
         If MediaEventEx Is Nothing Then Exit Sub
         Dim hr As Integer = 0
         Dim evCode As EventCode
-        Dim evParam1 As Integer
-        Dim evParam2 As Integer
+        Dim evParam1 As IntPtr
+        Dim evParam2 As IntPtr
 
         ' Process all queued events
         Do While MediaEventEx.GetEvent(evCode, evParam1, evParam2, 0) = 0
@@ -257,6 +257,9 @@ Public Class Form1
 
     Public Sub GrabImage()
 
+        ' The previous photo is freed, so that a failed grab leaves no image to save.
+        If PictureBox2.Image Is Nothing = False Then PictureBox2.Image.Dispose()
+        PictureBox2.Image = Nothing
         Try
             PictureBox2.Visible = True
             ' CopyFromScreen copies whatever pixels are on screen over PictureBox1, so the window
@@ -275,7 +278,8 @@ Public Class Form1
             MediaControl.Run()
 
             PictureBox2.Visible = False
-        Catch
+        Catch ex As Exception
+            MessageBox.Show("The photo could not be taken. With error : " + ex.Message)
         End Try
 
     End Sub
@@ -283,6 +287,7 @@ Public Class Form1
     Public Sub PhotographierToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PhotographierToolStripMenuItem.Click
         Dim SaveFileDialog1 As New SaveFileDialog
         GrabImage()
+        If PictureBox2.Image Is Nothing Then Exit Sub
 
         SaveFileDialog1.DefaultExt = "bmp"
         SaveFileDialog1.Filter = "Fichiers image (*.bmp)|*.bmp | All files (*.*)|*.*"
