@@ -30,13 +30,13 @@ Public Class Form1
     Private CaptureGraphBuilder As ICaptureGraphBuilder2 = Nothing
 
     Private rot As DsROTEntry = Nothing
-    Private x As Integer = Screen.PrimaryScreen.Bounds.Width
-    Private y As Integer = Screen.PrimaryScreen.Bounds.Height
+    Private screenWidth As Integer = Screen.PrimaryScreen.Bounds.Width
+    Private screenHeight As Integer = Screen.PrimaryScreen.Bounds.Height
     ''' <summary>
     ''' Primary screen aspect rounded to one decimal, e.g. 1920 / 1080 = 1.777 gives 1.8.
     ''' Form1_Resize compares the picture box against this value.
     ''' </summary>
-    Private ratio As Double = Math.Round(x / y, 1)
+    Private ratio As Double = Math.Round(screenWidth / screenHeight, 1)
 #End Region
 
     Public Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -95,7 +95,7 @@ Public Class Form1
         ' Client height is 400 scaled by the screen proportion, e.g. 400 / 1920 * 1080 = 225, plus
         ' the border and caption height taken from the difference between Height and
         ' ClientSize.Height.
-        Me.Height = (400 / x * y) + (Me.Height - Me.ClientSize.Height)
+        Me.Height = (400 / screenWidth * screenHeight) + (Me.Height - Me.ClientSize.Height)
         ' Positions the video window and sets the title for the new size.
         Form1_Resize(sender, e)
         AuPremierPlanToolStripMenuItem.Checked = True
@@ -315,7 +315,7 @@ Public Class Form1
         Dim message As String
         message = "Aide pour conserver les proportions lors d'un redimensionnement de l'écran de la WebCam." + vbLf + vbLf
         ' Shows the primary screen resolution that the proportion check is based on.
-        message = message & "Définition = " & x & " * " & y & " pixels" & vbLf & vbLf
+        message = message & "Définition = " & screenWidth & " * " & screenHeight & " pixels" & vbLf & vbLf
         message = message + "Dans le bandeau après le titre, doit être affichée la valeur 0,0 pour conserver la proportion." + vbLf + vbLf
         message = message + "Si une valeur différente de 0,0 est affichée, corriger en modifiant la taille." + vbLf
         MsgBox(message, MsgBoxStyle.Information, "Aide proportions webcam")
