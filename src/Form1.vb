@@ -111,8 +111,8 @@ Public Class Form1
         ' PictureBox1 fills the client area, so this is the window's current aspect. The title
         ' shows ratio minus this value, e.g. 1.8 - 1.8 gives "0.0" at 400x225, which the help text
         ' calls the proportion-keeping value.
-        Dim ratio2 As Double = Math.Round(PictureBox1.Width / PictureBox1.Height, 1)
-        Me.Text = " WebCam" & "   " & Format(Math.Round((ratio - ratio2), 1), "0.0")
+        Dim pictureRatio As Double = Math.Round(PictureBox1.Width / PictureBox1.Height, 1)
+        Me.Text = " WebCam" & "   " & Format(Math.Round((ratio - pictureRatio), 1), "0.0")
         ' VideoWindow is Nothing until GetInterfaces has run, so resizes before then only update
         ' the title.
         If VideoWindow Is Nothing = False Then VideoWindow.SetWindowPosition(0, 0, PictureBox1.Width, PictureBox1.Height)
