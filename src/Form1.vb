@@ -247,7 +247,7 @@ Public Class Form1
         ' Process all queued events
         Do While MediaEventEx.GetEvent(evCode, evParam1, evParam2, 0) = 0
             ' Free memory associated with callback, since we're not using it
-            hr = MediaEventEx.FreeEventParams(evCode, CType(evParam1, IntPtr), CType(evParam2, IntPtr))
+            hr = MediaEventEx.FreeEventParams(evCode, evParam1, evParam2)
             DsError.ThrowExceptionForHR(hr)
         Loop
 
