@@ -17,11 +17,10 @@ Public Class Form1
 
     Private CurrentState As PlayState = PlayState.Stopped
     ''' <summary>
-    ''' Hex 8000 parses to 32768, the start of the Windows WM_APP message range, so WM_GRAPHNOTIFY
-    ''' is 32769. SetNotifyWindow uses it as the graph's notification message.
+    ''' &H8000 is the start of the Windows WM_APP message range. SetNotifyWindow uses
+    ''' WM_GRAPHNOTIFY as the graph's notification message.
     ''' </summary>
-    Dim D As Integer = Convert.ToInt32("0X8000", 16)
-    Public WM_GRAPHNOTIFY As Integer = (D + 1)
+    Public WM_GRAPHNOTIFY As Integer = &H8000 + 1
     Private VideoWindow As IVideoWindow = Nothing
     Private MediaControl As IMediaControl = Nothing
     Private MediaEventEx As IMediaEventEx = Nothing
